@@ -1,0 +1,98 @@
+// Stand-in for CndexLink.dll and the CNC controller behind it: a small native library for Linux,
+// written from the declarations and comments in src/Cndex.vb, that simulates one controller. It is
+// not the maker's library. This header holds the device configuration, the shared state and the
+// helpers that every part of the stand-in uses.
+#pragma once
+#include <cstdint>
+#include <cstring>
+#include <string>
+#include <vector>
+#include <map>
+#include <chrono>
+#include <ctime>
+
+// ****************************************
+// device configuration (the only fixed answers of the stand-in)
+// ****************************************
+namespace cfg {
+const char CODE_NUMBER[] = "CNDX-STANDIN-01";
+const char SW_VERSION[] = "1.0.0";
+const int NUM_OPTIONS = 8;                                  // bytes written by GetOptions_C
+const uint8_t OPTIONS[NUM_OPTIONS] = {1, 1, 0, 1, 0, 0, 1, 0};
+const uint8_t OPTION_LEVELS[NUM_OPTIONS] = {6, 6, 1, 5, 1, 1, 3, 1};
+const int NUM_HWKEY = 8;                                    // bytes written by GetHWKey_C
+const uint8_t HWKEY[NUM_HWKEY] = {0x43, 0x4E, 0x44, 0x58, 0x00, 0x00, 0x00, 0x01};
+const int NUM_RELEASE = 4;
+const uint8_t RELEASE[NUM_RELEASE] = {1, 0, 0, 0};
+// passwords of security levels 1..6 (SECURITY_LEVEL_C)
+const char* const PASSWORDS[7] = {"", "admin", "service", "oemadmin", "oemservice", "useradmin", "user"};
+const int NUM_PROCESSES = 2;
+const int NUM_AXES = 5;
+struct Axis { int16_t process; char name; int16_t type; int16_t iface; };
+const Axis AXES[NUM_AXES] = {{1, 'X', 0, 1}, {1, 'Y', 0, 1}, {1, 'Z', 0, 1}, {2, 'U', 0, 1}, {2, 'V', 0, 1}};
+const double RAPID_FEED = 10000.0;
+const int VAR_SIZE = 1000;                                  // elements per variable code and process
+const int TEXT_SIZE = 256;                                  // bytes per text code and process
+const int MEM_SIZE = 4096;                                  // bytes per PLC memory area (MemId 1..3)
+const int TOOL_RECS = 100, OFFSET_RECS = 100, USER_RECS = 100;
+const int TOOL2_RECS = 100, OFFSET2_RECS = 100, ORIGIN2_RECS = 100, USER2_RECS = 100;
+const int NUM_GCODES = 16;                                  // shorts written by GetGCode_C
+const int NUM_MCODES = 16;                                  // shorts written by GetMCode_C
+const int NUM_MSG_KINDS = 4;                                // ints written per array by CheckHistory_C
+const int16_t HIDDEN_LEVELS[4] = {6, 6, 6, 6};              // PROGRAM, USER, SYSTEM, OEM
+struct Event { int16_t id; int16_t type; const char* name; };
+const int NUM_EVENTS = 3;
+const Event EVENTS[NUM_EVENTS] = {{1, 0, "CYCLE_START"}, {2, 0, "CYCLE_END"}, {3, 1, "TOOL_CHANGE"}};
+}
+
+#define CNDEX_API extern "C" __attribute__((visibility("default")))
+typedef int16_t SHORT;
+typedef int32_t INT;
+
+// DLL_INTERFACE_ERR values
+const int DLL_INTERFACE_ERR_CLASS = 10;
+const int ERR_SERVER_NOT_CREATED = 3;
+const int ERR_INVALID_PARAMETER = 4;
+const int ERR_UAS_DISABLED_WHEN_RCM_ON = 6;
+
+// every entry point names its error outputs pErrClass and pErrNum
+#define FAIL(n) return fail(pErrClass, pErrNum, (n))
+#define OK() return ok(pErrClass, pErrNum)
+#define ARG(cond) if (!(cond)) FAIL(ERR_INVALID_PARAMETER)
+#define SESSION(s) if (!enter(s)) FAIL(ERR_SERVER_NOT_CREATED)
+#define PROC(p) ARG((p) >= 1 && (p) <= cfg::NUM_PROCESSES)
+
+inline SHORT fail(INT* c, INT* n, int e) { *c = DLL_INTERFACE_ERR_CLASS; *n = e; return 0; }
+inline SHORT ok(INT* c, INT* n) { *c = 0; *n = 0; return 1; }
+
+// ****************************************
+// sessions
+// ****************************************
+struct Session { bool open = true; std::string name; SHORT process = 1; int level = 6; bool server = false; };
+inline std::vector<Session> sessions;   // session number = index + 1
+inline Session* session_of(SHORT s) {
+    return s >= 1 && s <= (int)sessions.size() && sessions[s - 1].open ? &sessions[s - 1] : nullptr;
+}
+bool enter(SHORT s);                    // session check, then catch up the running programs
+
+inline const auto load_time = std::chrono::steady_clock::now();
+inline double now_ms() {
+    return std::chrono::duration<double, std::milli>(std::chrono::steady_clock::now() - load_time).count();
+}
+
+// copies text zero-terminated, cut to size bytes
+inline void put_text(uint8_t* dst, int size, const std::string& s) {
+    if (size <= 0) return;
+    int n = (int)s.size() < size - 1 ? (int)s.size() : size - 1;
+    memcpy(dst, s.data(), n);
+    memset(dst + n, 0, size - n);
+}
+
+// controller clock: host time plus the offset SetDateTime_C sets
+inline long long clock_offset = 0;
+inline struct tm controller_time() {
+    time_t t = time(nullptr) + clock_offset;
+    struct tm out;
+    localtime_r(&t, &out);
+    return out;
+}
