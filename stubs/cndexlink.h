@@ -96,3 +96,39 @@ inline struct tm controller_time() {
     localtime_r(&t, &out);
     return out;
 }
+
+// ****************************************
+// variables (per code and process 0..2), kept apart by kind
+// ****************************************
+enum VarKind { VAR_NONE, VAR_WORD, VAR_DOUBLE, VAR_TEXT };
+VarKind var_kind(int code);
+inline std::map<int, std::vector<int16_t>> word_vars;   // key code * 4 + process
+inline std::map<int, std::vector<double>> double_vars;
+inline std::map<int, std::vector<uint8_t>> text_vars;
+// Count elements from Index of a code's memory, or nullptr when they fall outside it
+template <class T> T* var_slot(std::map<int, std::vector<T>>& vars, int code, int process, int index, int count, int size) {
+    if (process < 0 || process > cfg::NUM_PROCESSES || index < 0 || count < 0 || index + count > size) return nullptr;
+    std::vector<T>& v = vars[code * 4 + process];
+    if (v.empty()) v.resize(size);
+    return v.data() + index;
+}
+// current value of a word or double variable, for monitoring; false when there is none
+bool var_value(int code, int process, int index, double* value);
+
+// ****************************************
+// messages: everything that records one goes through record() or warn()
+// ****************************************
+enum MsgKind { KIND_EMERG, KIND_ERROR, KIND_LOG, KIND_ANOMALY };     // ResetHistory_C FileType - 1
+struct Record {
+    int boot = 0; struct tm time = {}; int seq = 0; int code = 0; int process = 0; int info = 0;
+    std::string text, block, program;
+};
+inline std::vector<Record> history[4];
+inline int boot_id = 1;
+inline Record current_error[cfg::NUM_PROCESSES + 1], current_emerg[cfg::NUM_PROCESSES + 1], current_anomaly;
+inline bool anomaly_unread = false;
+inline std::string last_warning;
+struct LogLine { int16_t color; std::string text; };
+inline std::vector<LogLine> log_lines;
+Record& record(MsgKind kind, int process, int code, const std::string& text, int info = 0);
+void warn(const std::string& text);
