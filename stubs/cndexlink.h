@@ -132,3 +132,59 @@ struct LogLine { int16_t color; std::string text; };
 inline std::vector<LogLine> log_lines;
 Record& record(MsgKind kind, int process, int code, const std::string& text, int info = 0);
 void warn(const std::string& text);
+
+// ****************************************
+// tables II (records from 1), read by the NC status for origins and tool names
+// ****************************************
+struct ORIGIN_TABLE_II { double AxisVal[64]; uint16_t ExternType, ExternInd; int16_t Descr[33]; };
+struct TOOL_TABLE_II {
+    uint8_t ToolName[33]; uint16_t Status, LifeType; double MaxLife, RemLife; uint16_t OffsNum, ExternType, ExternInd;
+    double Duser[10]; int16_t Suser[10]; int16_t Descr[33];
+};
+struct OFFSET_VAL_II { double ValOrig, MaxChangeVal, ActChangeVal; };
+struct OFFSET_TABLE_II {
+    OFFSET_VAL_II LenVal[5], DiaVal[2]; uint16_t Orient, ExternType, ExternInd; double Duser[10]; int16_t Suser[10]; int16_t Descr[33];
+};
+struct USER_TABLE_II { double UserVal[4]; };
+static_assert(sizeof(ORIGIN_TABLE_II) == 584 && sizeof(TOOL_TABLE_II) == 232, "tables II as in Cndex.vb");
+static_assert(sizeof(OFFSET_TABLE_II) == 344 && sizeof(USER_TABLE_II) == 32, "tables II as in Cndex.vb");
+inline std::vector<ORIGIN_TABLE_II> origin_table2(cfg::ORIGIN2_RECS);
+inline std::vector<TOOL_TABLE_II> tool_table2(cfg::TOOL2_RECS);
+inline std::vector<OFFSET_TABLE_II> offset_table2(cfg::OFFSET2_RECS);
+inline std::vector<USER_TABLE_II> user_table2(cfg::USER2_RECS);
+
+// ****************************************
+// processes, axes and the block interpreter
+// ****************************************
+enum { MDI = 1, AUTO = 2, SEMI = 3, MANJOG = 4, INCJOG = 5, PROFILE = 6, HOME = 7 };
+enum { IDLE = 1, CYCLE = 2, HOLDA = 3, ERRO = 6, EMERG = 9 };
+const double BLOCK_MS = 10.0;                       // wall time of one block in AUTO
+struct ProcState {
+    int mode = AUTO, status = IDLE, substatus = 0;
+    std::string mdi;
+    std::string prog_name;                          // active program: name, its lines, the next block
+    std::vector<std::string> lines;
+    int cur = 0;
+    double next_due = 0, held_left = 0;
+    std::string msg;                                // the last (message) of the program
+    int markers_passed = 0, marker_line = 0, since_marker = 0;
+    std::string marker_name;
+    int origin = 0, hoff = 0;
+    double ptool = 0, atool = 0, speed = 0, feed = 0;
+    std::vector<int16_t> gcodes, mcodes;
+    int16_t feed_ov = 100, rapid_ov = 100, speed_ov = 100, man_ov = 100;
+    double jog_incr = 0;
+    uint8_t jog_dir = 0, ax_sel = 0, rcm = 0, uas = 0;
+};
+inline ProcState procs[cfg::NUM_PROCESSES + 1];
+inline double axis_pos[cfg::NUM_AXES];              // programmed (part) coordinates by axis id - 1
+inline bool shut_down = false;                      // BootShutDown_C until the next reboot
+int axis_index(int process, char name);             // -1 when the process has no such axis
+double total_offset(int process, int axis);         // the active origin's value for the axis
+struct Word { char letter; double value; };
+struct Block { std::vector<Word> words; std::string msg, marker; bool has_msg = false; };
+// parses one block; on a faulty word gives false and the word in err
+bool parse_block(int process, const std::string& line, Block& b, std::string& err);
+bool exec_block(int process, const std::string& line, int line_no);
+void load_program(int process, const std::string& name, const std::string& text);
+void run_due(int process);

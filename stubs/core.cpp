@@ -3,7 +3,9 @@
 #include "cndexlink.h"
 
 bool enter(SHORT s) {
-    return session_of(s) != nullptr;
+    if (!session_of(s)) return false;
+    for (int p = 1; p <= cfg::NUM_PROCESSES; p++) run_due(p);
+    return true;
 }
 
 CNDEX_API SHORT OpenSession_C(const uint8_t* RemoteName, SHORT* pUserSession, INT* pErrClass, INT* pErrNum) {
