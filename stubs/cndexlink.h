@@ -10,6 +10,7 @@
 #include <map>
 #include <chrono>
 #include <ctime>
+#include <algorithm>
 
 // ****************************************
 // device configuration (the only fixed answers of the stand-in)
@@ -188,3 +189,16 @@ bool parse_block(int process, const std::string& line, Block& b, std::string& er
 bool exec_block(int process, const std::string& line, int line_no);
 void load_program(int process, const std::string& name, const std::string& text);
 void run_due(int process);
+
+// ****************************************
+// drives and files
+// ****************************************
+std::string u8(const char16_t* text);                       // UTF-16 from an LPWStr to UTF-8
+void put_wtext(char16_t* dst, int size, const std::string& text);
+const char* const HIDDEN_DRIVES[4] = {"PROGRAM", "USER", "SYSTEM", "OEM"};  // logical dirs 0..3
+std::string hidden_folder(int dir);                         // made under the controller's folder on first use
+// host path of DRIVE:\dir\file for a security level; false for an unknown drive or one above the level
+bool resolve_path(int level, const std::string& path, std::string& host);
+enum FileOp { OP_MD, OP_RD, OP_DEL, OP_COPY, OP_REN };
+// one file operation on host paths, shared by the LogFS calls and the boot shell; false when refused
+bool file_op(FileOp op, const std::string& from, const std::string& to = "", bool fail_if_exists = false);
