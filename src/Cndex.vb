@@ -2109,10 +2109,10 @@ Public Class Cndex
 
     Public Structure MARKER_INFO
         Public Number As Short
-        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=5)> Public Linenum As Integer
-        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=5)> Public NumBlks As Integer
-        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=MD_CODE)> Public MarkerName As Byte
-        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=660)> Public PPname As Byte
+        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=5)> Public Linenum As Integer()
+        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=5)> Public NumBlks As Integer()
+        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=MD_CODE)> Public MarkerName As Byte()
+        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=660)> Public PPname As Byte()
     End Structure
 
     Public Structure REMAP_DEF

@@ -163,7 +163,7 @@ const double BLOCK_MS = 10.0;                       // wall time of one block in
 struct ProcState {
     int mode = AUTO, status = IDLE, substatus = 0;
     std::string mdi;
-    std::string prog_name;                          // active program: name, its lines, the next block
+    std::string prog_name, prog_file;               // active program: name, host file, its lines, the next block
     std::vector<std::string> lines;
     int cur = 0;
     double next_due = 0, held_left = 0;
@@ -202,3 +202,9 @@ bool resolve_path(int level, const std::string& path, std::string& host);
 enum FileOp { OP_MD, OP_RD, OP_DEL, OP_COPY, OP_REN };
 // one file operation on host paths, shared by the LogFS calls and the boot shell; false when refused
 bool file_op(FileOp op, const std::string& from, const std::string& to = "", bool fail_if_exists = false);
+
+// ****************************************
+// part-program name table
+// ****************************************
+struct PPName { std::string name, ext; int dir; std::string physical; };
+inline std::vector<PPName> pp_names;
