@@ -1692,7 +1692,7 @@ Public Class Cndex
 
 
         <DllImport("CndexLink.dll", EntryPoint:="CheckHistory_C")>
-        Public Shared Function CheckHistory_C(ByVal UserSession As Short, <Out()> ByRef pThisBootMsgCounter As Integer(), <Out()> ByRef pAllBootMsgCounter As Integer(), <Out()> ByRef pThisBootID As Integer, <Out()> ByRef pErrClass As Integer, <Out()> ByRef pErrNum As Integer) As Short
+        Public Shared Function CheckHistory_C(ByVal UserSession As Short, <Out()> ByVal pThisBootMsgCounter As Integer(), <Out()> ByVal pAllBootMsgCounter As Integer(), <Out()> ByRef pThisBootID As Integer, <Out()> ByRef pErrClass As Integer, <Out()> ByRef pErrNum As Integer) As Short
         End Function
         <DllImport("CndexLink.dll", EntryPoint:="ResetHistory_C")>
         Public Shared Function ResetHistory_C(ByVal UserSession As Short, ByVal FileType As Integer, <Out()> ByRef pErrClass As Integer, <Out()> ByRef pErrNum As Integer) As Short

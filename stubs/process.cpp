@@ -56,7 +56,7 @@ bool exec_block(int process, const std::string& line, int line_no) {
         pr.status = ERRO;
         Record& rec = record(KIND_ERROR, process, NC_ERR_UNKNOWN_WORD, "unknown word " + err);
         rec.block = line;
-        rec.program = pr.prog_name;
+        rec.program = line_no ? pr.prog_name : "";
         return false;
     }
     std::vector<int16_t> g, m;
