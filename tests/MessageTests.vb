@@ -35,6 +35,8 @@ Public Class MessageTests
         Check(Cn.ReadCurrentEmergMsg_C(s, 2, emerg, c, n), c, n)
         Assert.Equal(2S, emerg.Process)
         Assert.Equal(Cndex.EMERG, CInt(emerg.Proc_Err))
+        Check(Cn.ReadHistoryEmergMsg_C(s, 1, 2, emerg, c, n), c, n)
+        Assert.Equal(New Integer() {1, 2001}, New Integer() {emerg.Process, emerg.Code_Err})
         Reboot(s, Cndex.BOOT_RUN_MODE)
         Check(Cn.BootPhaseEnquiry_C(s, phase, c, n), c, n)
         Assert.Equal(CShort(Cndex.BOOT_RUN_MODE), phase)
@@ -86,6 +88,8 @@ Public Class MessageTests
         Dim current As Cndex.MSG_ANOMALY
         Check(Cn.ReadCurrentAnomalyMsg_C(s, current, c, n), c, n)
         Assert.Equal(4095, current.Linea)
+        Check(Cn.ReadHistoryAnomalyMsg_C(s, 1, 1, current, c, n), c, n)
+        Assert.Equal("memory 3 accessed past its end at offset 4095", Text(current.FormatTxt))
         Dim env, task, level, modul, code, active, seg As Short, offset As Integer
         Check(Cn.ReadAnomalyMsg_C(s, env, task, level, modul, code, active, seg, offset, c, n), c, n)
         Assert.Equal(New Integer() {3, 4095}, New Integer() {seg, offset})

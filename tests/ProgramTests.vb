@@ -128,6 +128,10 @@ Public Class ProgramTests
         Assert.Equal(3.0, Axis(s, 2, "V"c))
         Check(Cn.ReadPartProgramMsg_C(s, 2, msg, c, n), c, n)
         Assert.Equal("FROM DNC", msg)
+        Check(Cn.DncInit_C(s, 2, "J13STOP", c, n), c, n)
+        Check(Cn.DncData_C(s, 2, "U9", c, n), c, n)
+        Check(Cn.DncStop_C(s, 2, c, n), c, n)
+        Check(Cn.DncEof_C(s, 2, c, n), c, n, 4)
     End Sub
 
     <Fact>
