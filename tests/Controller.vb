@@ -12,6 +12,27 @@ Public Module Controller
         Return s
     End Function
 
+    ' runs one block in MDI on a process
+    Public Sub Mdi(ByVal s As Short, ByVal proc As Short, ByVal block As String)
+        Dim c As Integer, n As Integer
+        Check(Cn.SetProcessMode_C(s, proc, Cndex.MDI, c, n), c, n)
+        Check(Cn.SetMdiString_C(s, proc, block, c, n), c, n)
+        Check(Cn.Cycle_C(s, proc, 1, c, n), c, n)
+    End Sub
+
+    Public Function Status(ByVal s As Short, ByVal proc As Short) As Short
+        Dim c As Integer, n As Integer, stat As Cndex.PROCDATA
+        Check(Cn.GetProcessStatus_C(s, proc, stat, c, n), c, n)
+        Return stat.Status
+    End Function
+
+    Public Function Position(ByVal s As Short, ByVal proc As Short, ByVal axis As Char, ByVal selector As Short) As Cndex.GETINTDATA
+        Dim c As Integer, n As Integer, count As Short = 1
+        Dim pos(0) As Cndex.GETINTDATA
+        Check(Cn.GetAxesPosition_C(s, proc, CByte(AscW(axis)), selector, count, pos, c, n), c, n)
+        Return pos(0)
+    End Function
+
     ' checks a call's result: 1 with no error, or 0 with class 10 and the number expected
     Public Sub Check(ByVal result As Short, ByVal c As Integer, ByVal n As Integer, Optional ByVal errNum As Integer = 0)
         If errNum = 0 Then

@@ -5,22 +5,9 @@ Public Class MessageTests
         Check(Cn.BootReboot_C(s, c, n), c, n)
     End Sub
 
-    Private Shared Function Status(ByVal s As Short, ByVal proc As Short) As Short
-        Dim c As Integer, n As Integer, stat As Cndex.PROCDATA
-        Check(Cn.GetProcessStatus_C(s, proc, stat, c, n), c, n)
-        Return stat.Status
-    End Function
-
     Private Shared Function Text(ByVal bytes As Byte()) As String
         Return Encoding.ASCII.GetString(bytes, 0, Cn.ByteArrayLen(bytes, bytes.Length))
     End Function
-
-    Private Shared Sub FaultyMdi(ByVal s As Short, ByVal block As String)
-        Dim c As Integer, n As Integer
-        Check(Cn.SetProcessMode_C(s, 2, Cndex.MDI, c, n), c, n)
-        Check(Cn.SetMdiString_C(s, 2, block, c, n), c, n)
-        Check(Cn.Cycle_C(s, 2, 1, c, n), c, n)
-    End Sub
 
     <Fact>
     Public Sub J4_Boot()
@@ -111,10 +98,10 @@ Public Class MessageTests
         Dim c As Integer, n As Integer, bootBefore As Integer, boot As Integer
         Dim s As Short = Open()
         Dim thisBoot(3) As Integer, allBoots(3) As Integer, allBefore(3) As Integer
-        FaultyMdi(s, "G1 Q1")
+        Mdi(s, 2, "G1 Q1")
         Check(Cn.CheckHistory_C(s, allBefore, allBefore, bootBefore, c, n), c, n)
         Reboot(s, Cndex.BOOT_RUN_MODE)
-        FaultyMdi(s, "G1 Q2")
+        Mdi(s, 2, "G1 Q2")
         Check(Cn.CheckHistory_C(s, thisBoot, allBoots, boot, c, n), c, n)
         Assert.Equal(bootBefore + 1, boot)
         Assert.Equal(New Integer() {0, 1, 1, 0}, thisBoot)

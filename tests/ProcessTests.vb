@@ -1,19 +1,4 @@
 Public Class ProcessTests
-    ' runs one block in MDI on a process
-    Private Sub Mdi(ByVal s As Short, ByVal proc As Short, ByVal block As String)
-        Dim c As Integer, n As Integer
-        Check(Cn.SetProcessMode_C(s, proc, Cndex.MDI, c, n), c, n)
-        Check(Cn.SetMdiString_C(s, proc, block, c, n), c, n)
-        Check(Cn.Cycle_C(s, proc, 1, c, n), c, n)
-    End Sub
-
-    Private Function Position(ByVal s As Short, ByVal proc As Short, ByVal axis As Char, ByVal selector As Short) As Cndex.GETINTDATA
-        Dim c As Integer, n As Integer, count As Short = 1
-        Dim pos(0) As Cndex.GETINTDATA
-        Check(Cn.GetAxesPosition_C(s, proc, CByte(AscW(axis)), selector, count, pos, c, n), c, n)
-        Return pos(0)
-    End Function
-
     <Fact>
     Public Sub J8_ProcessControl()
         Dim c As Integer, n As Integer, proc As Short, stat As Cndex.PROCDATA
@@ -104,14 +89,12 @@ Public Class ProcessTests
 
     <Fact>
     Public Sub UnknownWordSetsErroUntilReset()
-        Dim c As Integer, n As Integer, stat As Cndex.PROCDATA
+        Dim c As Integer, n As Integer
         Dim s As Short = Open()
         Mdi(s, 2, "G1 Q5")
-        Check(Cn.GetProcessStatus_C(s, 2, stat, c, n), c, n)
-        Assert.Equal(CShort(Cndex.ERRO), stat.Status)
+        Assert.Equal(CShort(Cndex.ERRO), Status(s, 2))
         Check(Cn.Reset_C(s, 2, c, n), c, n)
-        Check(Cn.GetProcessStatus_C(s, 2, stat, c, n), c, n)
-        Assert.Equal(CShort(Cndex.IDLE), stat.Status)
+        Assert.Equal(CShort(Cndex.IDLE), Status(s, 2))
     End Sub
 
     <Fact>

@@ -6,12 +6,6 @@ Public Class ProgramTests
         File.WriteAllText(Path.Combine(folder, physical), text)
     End Sub
 
-    Private Shared Function Status(ByVal s As Short, ByVal proc As Short) As Short
-        Dim c As Integer, n As Integer, stat As Cndex.PROCDATA
-        Check(Cn.GetProcessStatus_C(s, proc, stat, c, n), c, n)
-        Return stat.Status
-    End Function
-
     Private Shared Sub WaitIdle(ByVal s As Short, ByVal proc As Short)
         Dim watch As Stopwatch = Stopwatch.StartNew()
         While Status(s, proc) <> Cndex.IDLE
@@ -30,12 +24,6 @@ Public Class ProgramTests
         Dim c As Integer, n As Integer, blk As Cndex.GETBLKNUMDATA
         Check(Cn.GetBlkNum_C(s, proc, blk, c, n), c, n)
         Return blk.MainActBlk
-    End Function
-
-    Private Shared Function Axis(ByVal s As Short, ByVal proc As Short, ByVal name As Char) As Double
-        Dim c As Integer, n As Integer, count As Short = 1, pos(0) As Cndex.GETINTDATA
-        Check(Cn.GetAxesPosition_C(s, proc, CByte(AscW(name)), Cndex.PROGPOS, count, pos, c, n), c, n)
-        Return pos(0).position
     End Function
 
     ' a program of many X moves, long enough to watch it run
@@ -89,8 +77,8 @@ Public Class ProgramTests
         Check(Cn.Cycle_C(s, 1, 1, c, n), c, n)
         Assert.Equal(CShort(Cndex.CYCLE), Status(s, 1))
         WaitIdle(s, 1)
-        Assert.Equal(50.0, Axis(s, 1, "X"c))
-        Assert.Equal(7.0, Axis(s, 1, "Y"c))
+        Assert.Equal(50.0, Position(s, 1, "X"c, Cndex.PROGPOS).position)
+        Assert.Equal(7.0, Position(s, 1, "Y"c, Cndex.PROGPOS).position)
         Dim msg As String = Nothing
         Check(Cn.ReadPartProgramMsg_C(s, 1, msg, c, n), c, n)
         Assert.Equal("DONE", msg)
@@ -124,8 +112,8 @@ Public Class ProgramTests
         Assert.Equal("J13DNC", main)
         Check(Cn.SetProcessMode_C(s, 2, Cndex.AUTO, c, n), c, n)
         Check(Cn.SyncroCycle_C(s, 2, c, n), c, n)
-        Assert.Equal(2.0, Axis(s, 2, "U"c))
-        Assert.Equal(3.0, Axis(s, 2, "V"c))
+        Assert.Equal(2.0, Position(s, 2, "U"c, Cndex.PROGPOS).position)
+        Assert.Equal(3.0, Position(s, 2, "V"c, Cndex.PROGPOS).position)
         Check(Cn.ReadPartProgramMsg_C(s, 2, msg, c, n), c, n)
         Assert.Equal("FROM DNC", msg)
         Check(Cn.DncInit_C(s, 2, "J13STOP", c, n), c, n)
@@ -166,7 +154,7 @@ Public Class ProgramTests
         Assert.Equal(held, BlockNumber(s, 1))
         Check(Cn.Hold_C(s, 1, 0, c, n), c, n)
         WaitIdle(s, 1)
-        Assert.Equal(50.0, Axis(s, 1, "X"c))
+        Assert.Equal(50.0, Position(s, 1, "X"c, Cndex.PROGPOS).position)
     End Sub
 
     <Fact>
@@ -178,9 +166,9 @@ Public Class ProgramTests
         Check(Cn.DncEof_C(s, 2, c, n), c, n)
         Check(Cn.SetProcessMode_C(s, 2, Cndex.SEMI, c, n), c, n)
         Check(Cn.Cycle_C(s, 2, 1, c, n), c, n)
-        Assert.Equal(5.0, Axis(s, 2, "U"c))
+        Assert.Equal(5.0, Position(s, 2, "U"c, Cndex.PROGPOS).position)
         Check(Cn.Cycle_C(s, 2, 1, c, n), c, n)
-        Assert.Equal(6.0, Axis(s, 2, "U"c))
+        Assert.Equal(6.0, Position(s, 2, "U"c, Cndex.PROGPOS).position)
         Assert.Equal(3, BlockNumber(s, 2))
     End Sub
 

@@ -1,11 +1,4 @@
 Public Class TableTests
-    Private Shared Sub Mdi(ByVal s As Short, ByVal block As String)
-        Dim c As Integer, n As Integer
-        Check(Cn.SetProcessMode_C(s, 1, Cndex.MDI, c, n), c, n)
-        Check(Cn.SetMdiString_C(s, 1, block, c, n), c, n)
-        Check(Cn.Cycle_C(s, 1, 1, c, n), c, n)
-    End Sub
-
     Private Shared Function NewToolII(ByVal name As String) As Cndex.TOOL_TABLE_II
         Dim t As New Cndex.TOOL_TABLE_II
         t.ToolName = New Byte(32) {}
@@ -75,17 +68,16 @@ Public Class TableTests
         Assert.Equal(tool.ToolName, toolBack.ToolName)
         Assert.Equal(tool.Duser, toolBack.Duser)
         Assert.Equal(tool.Descr, toolBack.Descr)
-        Mdi(s1, "T6 M6")
+        Mdi(s1, 1, "T6 M6")
         Dim name As String = Nothing, progName As String = Nothing
         Check(Cn.GetToolNames_C(s1, 1, name, progName, c, n), c, n)
         Assert.Equal("DRILL8", name)
         Dim origin As New Cndex.ORIGIN_TABLE_II With {.AxisVal = New Double(63) {}, .Descr = New Short(32) {}}
         origin.AxisVal(0) = 100
         Check(Cn.SetOriginTabRecordII_C(s1, 2, origin, c, n), c, n)
-        Mdi(s1, "G55 X1")
-        Dim count As Short = 1, pos(0) As Cndex.GETINTDATA
-        Check(Cn.GetAxesPosition_C(s1, 1, CByte(AscW("X"c)), Cndex.INTPOS, count, pos, c, n), c, n)
-        Assert.Equal(New Double() {101, 100}, New Double() {pos(0).position, pos(0).TotalOffset})
+        Mdi(s1, 1, "G55 X1")
+        Dim pos As Cndex.GETINTDATA = Position(s1, 1, "X"c, Cndex.INTPOS)
+        Assert.Equal(New Double() {101, 100}, New Double() {pos.position, pos.TotalOffset})
         Dim offset As New Cndex.OFFSET_TABLE_II With {.LenVal = New Cndex.OFFSET_VAL_II(4) {}, .DiaVal = New Cndex.OFFSET_VAL_II(1) {}, .Duser = New Double(9) {}, .Suser = New Short(9) {}, .Descr = New Short(32) {}}
         offset.DiaVal(1).ActChangeVal = 0.25 : offset.Suser(9) = 3
         Check(Cn.LockTableII_C(s1, 3, c, n), c, n)
@@ -105,8 +97,7 @@ Public Class TableTests
         Check(Cn.GetOriginTabRecordII_C(s1, 2, originBack, c, n), c, n)
         Assert.Equal(100.0, originBack.AxisVal(0))
         Check(Cn.ResetSingleTableII_C(s1, 1, c, n), c, n)
-        Check(Cn.GetAxesPosition_C(s1, 1, CByte(AscW("X"c)), Cndex.INTPOS, count, pos, c, n), c, n)
-        Assert.Equal(1.0, pos(0).position)
+        Assert.Equal(1.0, Position(s1, 1, "X"c, Cndex.INTPOS).position)
     End Sub
 
     <Fact>
