@@ -6,18 +6,21 @@ static int next_seq = 1;
 // colour of a log line per kind: emergency, error, log (warnings), anomaly
 static const int16_t LOG_COLORS[4] = {1, 2, 3, 4};
 
-static void log_line(MsgKind kind, int process, int code, const std::string& text) {
+static Record stamped(int process, int code, const std::string& text, int info) {
     Record rec;
     rec.boot = boot_id; rec.time = controller_time(); rec.seq = next_seq++;
-    rec.code = code; rec.process = process; rec.info = kind; rec.text = text;
-    history[KIND_LOG].push_back(rec);
+    rec.code = code; rec.process = process; rec.info = info; rec.text = text;
+    return rec;
+}
+
+// the log's line for an event of any kind; its record's info is that kind
+static void log_line(MsgKind kind, int process, int code, const std::string& text) {
+    history[KIND_LOG].push_back(stamped(process, code, text, kind));
     log_lines.push_back({LOG_COLORS[kind], text});
 }
 
 Record& record(MsgKind kind, int process, int code, const std::string& text, int info) {
-    Record rec;
-    rec.boot = boot_id; rec.time = controller_time(); rec.seq = next_seq++;
-    rec.code = code; rec.process = process; rec.info = info; rec.text = text;
+    Record rec = stamped(process, code, text, info);
     history[kind].push_back(rec);
     log_line(kind, process, code, text);
     if (kind == KIND_ERROR) return current_error[process] = rec;

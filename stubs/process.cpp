@@ -2,7 +2,6 @@
 // the block interpreter shared by MDI, part programs and DNC, overrides and jog, NC status.
 #include "cndexlink.h"
 #include <cctype>
-#include <cmath>
 #include <sstream>
 
 const int NC_ERR_UNKNOWN_WORD = 1001;

@@ -27,20 +27,22 @@ bool var_value(int code, int process, int index, double* value) {
     return d != nullptr;
 }
 
-CNDEX_API SHORT ReadVarWord_C(SHORT UserSession, SHORT Code, SHORT Process, SHORT Index, SHORT NumVar, int16_t* pValue, INT* pErrClass, INT* pErrNum) {
-    SESSION(UserSession);
-    int16_t* v = var_kind(Code) == VAR_WORD ? var_slot(word_vars, Code, Process, Index, NumVar, cfg::VAR_SIZE) : nullptr;
+// copies NumVar word or double variables from Index to the caller (write false) or from it (write true)
+template <class T> static SHORT copy_vars(std::map<int, std::vector<T>>& vars, VarKind kind, SHORT Code, SHORT Process, SHORT Index, SHORT NumVar, T* caller, bool write, INT* pErrClass, INT* pErrNum) {
+    T* v = var_kind(Code) == kind ? var_slot(vars, Code, Process, Index, NumVar, cfg::VAR_SIZE) : nullptr;
     ARG(v);
-    memcpy(pValue, v, NumVar * sizeof(int16_t));
+    memcpy(write ? v : caller, write ? caller : v, NumVar * sizeof(T));
     OK();
 }
 
-CNDEX_API SHORT WriteVarWord_C(SHORT UserSession, SHORT Code, SHORT Process, SHORT Index, SHORT NumVar, const int16_t* pValue, INT* pErrClass, INT* pErrNum) {
+CNDEX_API SHORT ReadVarWord_C(SHORT UserSession, SHORT Code, SHORT Process, SHORT Index, SHORT NumVar, int16_t* pValue, INT* pErrClass, INT* pErrNum) {
     SESSION(UserSession);
-    int16_t* v = var_kind(Code) == VAR_WORD ? var_slot(word_vars, Code, Process, Index, NumVar, cfg::VAR_SIZE) : nullptr;
-    ARG(v);
-    memcpy(v, pValue, NumVar * sizeof(int16_t));
-    OK();
+    return copy_vars(word_vars, VAR_WORD, Code, Process, Index, NumVar, pValue, false, pErrClass, pErrNum);
+}
+
+CNDEX_API SHORT WriteVarWord_C(SHORT UserSession, SHORT Code, SHORT Process, SHORT Index, SHORT NumVar, int16_t* pValue, INT* pErrClass, INT* pErrNum) {
+    SESSION(UserSession);
+    return copy_vars(word_vars, VAR_WORD, Code, Process, Index, NumVar, pValue, true, pErrClass, pErrNum);
 }
 
 CNDEX_API SHORT WriteVarWordBit_C(SHORT UserSession, SHORT Code, SHORT Process, SHORT Index, SHORT BitIndex, SHORT BitValue, INT* pErrClass, INT* pErrNum) {
@@ -53,18 +55,12 @@ CNDEX_API SHORT WriteVarWordBit_C(SHORT UserSession, SHORT Code, SHORT Process, 
 
 CNDEX_API SHORT ReadVarDouble_C(SHORT UserSession, SHORT Code, SHORT Process, SHORT Index, SHORT NumVar, double* pValue, INT* pErrClass, INT* pErrNum) {
     SESSION(UserSession);
-    double* v = var_kind(Code) == VAR_DOUBLE ? var_slot(double_vars, Code, Process, Index, NumVar, cfg::VAR_SIZE) : nullptr;
-    ARG(v);
-    memcpy(pValue, v, NumVar * sizeof(double));
-    OK();
+    return copy_vars(double_vars, VAR_DOUBLE, Code, Process, Index, NumVar, pValue, false, pErrClass, pErrNum);
 }
 
-CNDEX_API SHORT WriteVarDouble_C(SHORT UserSession, SHORT Code, SHORT Process, SHORT Index, SHORT NumVar, const double* pValue, INT* pErrClass, INT* pErrNum) {
+CNDEX_API SHORT WriteVarDouble_C(SHORT UserSession, SHORT Code, SHORT Process, SHORT Index, SHORT NumVar, double* pValue, INT* pErrClass, INT* pErrNum) {
     SESSION(UserSession);
-    double* v = var_kind(Code) == VAR_DOUBLE ? var_slot(double_vars, Code, Process, Index, NumVar, cfg::VAR_SIZE) : nullptr;
-    ARG(v);
-    memcpy(v, pValue, NumVar * sizeof(double));
-    OK();
+    return copy_vars(double_vars, VAR_DOUBLE, Code, Process, Index, NumVar, pValue, true, pErrClass, pErrNum);
 }
 
 // Size bytes from Index; the wrapper allocates Size + 1
