@@ -2108,6 +2108,11 @@ Public Class Cndex
     End Structure
 
     Public Structure MARKER_INFO
+        ''' <summary>
+        ''' Number at 0, two padding bytes, Linenum at 4, NumBlks at 24, MarkerName at 44, PPname at
+        ''' 84, 744 bytes in all. The four arrays start as Nothing, and the Out marshaling of
+        ''' GetMarkerInfo_C creates each one at its SizeConst length.
+        ''' </summary>
         Public Number As Short
         <MarshalAs(UnmanagedType.ByValArray, SizeConst:=5)> Public Linenum As Integer()
         <MarshalAs(UnmanagedType.ByValArray, SizeConst:=5)> Public NumBlks As Integer()

@@ -97,9 +97,9 @@ Public Class MessageTests
     Public Sub J16_MessageHistory()
         Dim c As Integer, n As Integer, bootBefore As Integer, boot As Integer
         Dim s As Short = Open()
-        Dim thisBoot(3) As Integer, allBoots(3) As Integer, allBefore(3) As Integer
+        Dim thisBoot(3) As Integer, allBoots(3) As Integer, thisBefore(3) As Integer, allBefore(3) As Integer
         Mdi(s, 2, "G1 Q1")
-        Check(Cn.CheckHistory_C(s, allBefore, allBefore, bootBefore, c, n), c, n)
+        Check(Cn.CheckHistory_C(s, thisBefore, allBefore, bootBefore, c, n), c, n)
         Reboot(s, Cndex.BOOT_RUN_MODE)
         Mdi(s, 2, "G1 Q2")
         Check(Cn.CheckHistory_C(s, thisBoot, allBoots, boot, c, n), c, n)
