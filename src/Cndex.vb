@@ -1878,12 +1878,8 @@ Public Class Cndex
         ''' </summary>
         Public ReadOnly Property Name() As String
             Get
-                Dim u As New UTF8Encoding
-                Dim str As String = u.GetString(Me.NameArray, 0, MD_CODE)
-                Dim szTemp As String
-                Dim val As Char() = {Chr(0)}
-                szTemp = str.TrimEnd(val)
-                Return szTemp
+                Dim utf8Enc As New UTF8Encoding
+                Return utf8Enc.GetString(Me.NameArray, 0, MD_CODE).TrimEnd(Chr(0))
             End Get
         End Property
     End Structure
