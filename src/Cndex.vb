@@ -121,12 +121,11 @@ Public Class Cndex
     ' Funzioni di interfaccia verso la DLL
     ' *************************************************
     Public Function OpenSession_C(<[In]()> ByVal RemoteName As String, <Out()> ByRef pUserSession As Short, <Out()> ByRef pErrClass As Integer, <Out()> ByRef pErrNum As Integer) As Short
-        Dim nameBytes As Byte()
         Dim asciiEnc As New ASCIIEncoding
         ' ASCIIEncoding replaces every character above 127 with '?', and the appended Chr(0) gives
         ' the library its terminator. The & operator treats Nothing as an empty string, so a
         ' Nothing name sends only the terminator.
-        nameBytes = asciiEnc.GetBytes(RemoteName & Convert.ToChar(0))
+        Dim nameBytes As Byte() = asciiEnc.GetBytes(RemoteName & Convert.ToChar(0))
         ' The session number returned in pUserSession is the UserSession argument that every other
         ' call here takes.
         Return CndexLib.OpenSession_C(nameBytes, pUserSession, pErrClass, pErrNum)
@@ -186,31 +185,28 @@ Public Class Cndex
     ''' </summary>
     Public Function PPInsertName_C(ByVal UserSession As Short, ByVal LogicalName As String, ByVal LogicalExt As String, ByVal LogicalDir As Short, ByVal PhysicalName As String, <Out()> ByRef pErrClass As Integer, <Out()> ByRef pErrNum As Integer) As Short
         Dim asciiEnc As New ASCIIEncoding
-        Dim extBytes As Byte()
         ' Each name is encoded separately with its own trailing zero. An empty extension still
         ' sends one zero byte.
         Dim nameBytes As Byte() = asciiEnc.GetBytes(LogicalName & Convert.ToChar(0))
-        extBytes = asciiEnc.GetBytes(LogicalExt & Convert.ToChar(0))
+        Dim extBytes As Byte() = asciiEnc.GetBytes(LogicalExt & Convert.ToChar(0))
         Dim physBytes As Byte() = asciiEnc.GetBytes(PhysicalName & Convert.ToChar(0))
         Return CndexLib.PPInsertName_C(UserSession, nameBytes, extBytes, LogicalDir, physBytes, pErrClass, pErrNum)
     End Function
 
     Public Function PPDeleteName_C(ByVal UserSession As Short, ByVal LogicalName As String, ByVal LogicalExt As String, ByVal LogicalDir As Short, <Out()> ByRef NumberOfNamesDeleted As Short, <Out()> ByRef pErrClass As Integer, <Out()> ByRef pErrNum As Integer) As Short
         Dim asciiEnc As New ASCIIEncoding
-        Dim extBytes As Byte()
         Dim nameBytes As Byte() = asciiEnc.GetBytes(LogicalName & Convert.ToChar(0))
-        extBytes = asciiEnc.GetBytes(LogicalExt & Convert.ToChar(0))
+        Dim extBytes As Byte() = asciiEnc.GetBytes(LogicalExt & Convert.ToChar(0))
         Return CndexLib.PPDeleteName_C(UserSession, nameBytes, extBytes, LogicalDir, NumberOfNamesDeleted, pErrClass, pErrNum)
     End Function
 
     Public Function PPGetLogicalName_C(ByVal UserSession As Short, ByVal PhysicalName As String, <Out()> ByRef LogicalName As String, <Out()> ByRef LogicalExt As String, <Out()> ByRef pErrClass As Integer, <Out()> ByRef pErrNum As Integer) As Short
         Dim asciiEnc As New ASCIIEncoding
-        Dim extBytes As Byte(), nameBytes As Byte()
         Dim physBytes As Byte() = asciiEnc.GetBytes(PhysicalName & Convert.ToChar(0))
-        ' New Byte(SC_CODE) {} makes 51 bytes, of which at most 50 are decoded.
-        nameBytes = New Byte(SC_CODE) {}
+        ' 51 bytes, of which at most 50 are decoded.
+        Dim nameBytes(SC_CODE) As Byte
         ' Six bytes, of which at most five are decoded as the extension.
-        extBytes = New Byte(5) {}
+        Dim extBytes(5) As Byte
         Dim result As Short = CndexLib.PPGetLogicalName_C(UserSession, physBytes, nameBytes, extBytes, pErrClass, pErrNum)
         If result <> 0 Then
             Dim utf8Enc As New UTF8Encoding
@@ -222,9 +218,8 @@ Public Class Cndex
 
     Public Function PPGetPhysicalName_C(ByVal UserSession As Short, ByVal LogicalName As String, ByVal LogicalExt As String, ByVal LogicalDir As Short, <Out()> ByRef PhysicalName As String, <Out()> ByRef pErrClass As Integer, <Out()> ByRef pErrNum As Integer) As Short
         Dim asciiEnc As New ASCIIEncoding
-        Dim extBytes As Byte()
         Dim nameBytes As Byte() = asciiEnc.GetBytes(LogicalName & Convert.ToChar(0))
-        extBytes = asciiEnc.GetBytes(LogicalExt & Convert.ToChar(0))
+        Dim extBytes As Byte() = asciiEnc.GetBytes(LogicalExt & Convert.ToChar(0))
         ' Eleven bytes, of which at most ten are decoded.
         Dim physBytes(10) As Byte
         Dim result As Short = CndexLib.PPGetPhysicalName_C(UserSession, nameBytes, extBytes, LogicalDir, physBytes, pErrClass, pErrNum)
@@ -237,17 +232,15 @@ Public Class Cndex
 
     Public Function PPGetLogicalDir_C(ByVal UserSession As Short, ByVal LogicalName As String, ByVal LogicalExt As String, <Out()> ByRef LogicalDir As Short, <Out()> ByRef pErrClass As Integer, <Out()> ByRef pErrNum As Integer) As Short
         Dim asciiEnc As New ASCIIEncoding
-        Dim extBytes As Byte()
         Dim nameBytes As Byte() = asciiEnc.GetBytes(LogicalName & Convert.ToChar(0))
-        extBytes = asciiEnc.GetBytes(LogicalExt & Convert.ToChar(0))
+        Dim extBytes As Byte() = asciiEnc.GetBytes(LogicalExt & Convert.ToChar(0))
         Return CndexLib.PPGetLogicalDir_C(UserSession, nameBytes, extBytes, LogicalDir, pErrClass, pErrNum)
     End Function
 
     Public Function PPUpdate_C(ByVal UserSession As Short, ByVal LogicalName As String, ByVal LogicalExt As String, ByVal LogicalDir As Short, <Out()> ByRef pErrClass As Integer, <Out()> ByRef pErrNum As Integer) As Short
         Dim asciiEnc As New ASCIIEncoding
-        Dim extBytes As Byte()
         Dim nameBytes As Byte() = asciiEnc.GetBytes(LogicalName & Convert.ToChar(0))
-        extBytes = asciiEnc.GetBytes(LogicalExt & Convert.ToChar(0))
+        Dim extBytes As Byte() = asciiEnc.GetBytes(LogicalExt & Convert.ToChar(0))
         Return CndexLib.PPUpdate_C(UserSession, nameBytes, extBytes, LogicalDir, pErrClass, pErrNum)
     End Function
 
@@ -424,11 +417,10 @@ Public Class Cndex
     End Function
 
     Public Function GetToolNames_C(ByVal UserSession As Short, ByVal Process As Short, <Out()> ByRef Tool As String, <Out()> ByRef ProgTool As String, <Out()> ByRef pErrClass As Integer, <Out()> ByRef pErrNum As Integer) As Short
-        Dim progToolBytes As Byte()
         Dim result As Short
         ' Two 35-byte buffers, each decoded up to 34 bytes.
         Dim toolBytes(34) As Byte
-        progToolBytes = New Byte(34) {}
+        Dim progToolBytes(34) As Byte
         result = CndexLib.GetToolNames_C(UserSession, Process, toolBytes, progToolBytes, pErrClass, pErrNum)
         If result <> 0 Then
             Dim utf8Enc As New UTF8Encoding
@@ -1024,9 +1016,8 @@ Public Class Cndex
     End Function
 
     Public Function DncData_C(ByVal UserSession As Short, ByVal Process As Short, ByVal pData As String, <Out()> ByRef pErrClass As Integer, <Out()> ByRef pErrNum As Integer) As Short
-        Dim dataBytes As Byte()
         Dim asciiEnc As New ASCIIEncoding
-        dataBytes = asciiEnc.GetBytes(pData & Convert.ToChar(0))
+        Dim dataBytes As Byte() = asciiEnc.GetBytes(pData & Convert.ToChar(0))
         Return CndexLib.DncData_C(UserSession, Process, dataBytes, pErrClass, pErrNum)
     End Function
 
@@ -1045,21 +1036,18 @@ Public Class Cndex
     End Function
 
     Public Function ManagePartProgram_C(ByVal UserSession As Short, ByVal Process As Short, ByVal Mode As Short, ByVal PPPath As String, <Out()> ByRef ErrString As String, <Out()> ByRef pErrClass As Integer, <Out()> ByRef pErrNum As Integer) As Short
-        Dim utf8Enc As UTF8Encoding
         Dim asciiEnc As New ASCIIEncoding
-        Dim errBytes As Byte()
         Dim pathBytes As Byte() = asciiEnc.GetBytes(PPPath & Convert.ToChar(0))
         ' 185 bytes; only the first 184 are decoded below.
-        errBytes = New Byte(184) {}
+        Dim errBytes(184) As Byte
         Dim result As Short = CndexLib.ManagePartProgram_C(UserSession, Process, Mode, pathBytes, errBytes, pErrClass, pErrNum)
         ' Unlike the other text wrappers, ErrString is assigned whatever the result, so a failed
         ' call still returns the library's text.
-        utf8Enc = New UTF8Encoding
+        Dim utf8Enc As New UTF8Encoding
         Dim errText As String = utf8Enc.GetString(errBytes, 0, 184)
-        Dim trimChars As Char() = {Chr(0)}
         ' TrimEnd strips only trailing zero bytes, so anything after an inner zero stays in the
         ' string. A buffer the library leaves untouched gives an empty string.
-        ErrString = errText.TrimEnd(trimChars)
+        ErrString = errText.TrimEnd(Chr(0))
         Return result
     End Function
 
