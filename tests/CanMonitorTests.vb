@@ -58,7 +58,7 @@ Public Class CanMonitorTests
     <Fact>
     Public Sub J21_Monitoring()
         Dim c As Integer, n As Integer, plain As Integer, synced As Integer, trigger As Integer
-        Dim v1, v2, axis, w1, w2, t1 As Short
+        Dim v1, axis, w1, w2, t1 As Short
         Dim s As Short = Open()
         Dim before As Cndex.MON_DEBUG_INFO = Debug(s)
         Check(Cn.WriteVarDouble_C(s, Cndex.GD_CODE, 0, 700, 3, New Double() {42.5, 7, 0}, c, n), c, n)
